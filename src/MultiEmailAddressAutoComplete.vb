@@ -23,7 +23,7 @@ Public Class MultiEmailAddressAutoComplete
     Public ReadOnly Property SelectedValues() As List(Of String)
         Get
             ' "a@x; b@y; " yields "a@x" and "b@y"; empty segments are dropped.
-            Return Text.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) s.Trim()).ToList()
+            Return Text.Split({";"c}).Select(Function(s) s.Trim()).Where(Function(s) s <> "").ToList()
         End Get
     End Property
 
