@@ -53,6 +53,20 @@ Public Class NumericOnlyTextBoxTests
         Assert.Equal("", _box.Text)
         _box.Text = "0"
         Assert.Equal("", _box.Text)
+
+        ' While the box has focus the minimum waits for the box to be left, so 15 can be typed.
+        Dim other As New TextBox With {.Top = 40}
+        _box.MinimumValue = 10
+        Using ShowOnForm(_box, other)
+            _box.Focus()
+            _box.Text = "1"
+            _box.AppendText("5")
+            Assert.Equal("15", _box.Text)
+            _box.Text = "5"
+            other.Focus()
+            Application.DoEvents()
+            Assert.Equal("", _box.Text)
+        End Using
     End Sub
 
     <Fact>

@@ -89,17 +89,18 @@ Public Class NumericOnlyTextBox
         Call MyBase.WndProc(m)
     End Sub
 
-    Private Sub NumericOnlyTextBox_TextChanged(sender As Object, e As EventArgs) Handles Me.TextChanged
+    Private Sub NumericOnlyTextBox_TextChanged(sender As Object, e As EventArgs) Handles Me.TextChanged, Me.LostFocus
         ' Compared as Double, so a lone "-" is not numeric and is left alone. Setting Text raises
         ' this event again, this time in range; with limits 1 and 100, "150" becomes "100" or
-        ' empty.
+        ' empty. While the box has focus a number below the minimum may still be typed on, so
+        ' with limits 10 and 100 "1" waits to become "15", and is judged when focus leaves.
         If IsNumeric(Me.Text) AndAlso CDbl(Me.Text) > Me.MaximumValue Then
             If Me.ReplaceOutOfRangeNumbersWithValidNumbers Then
                 Me.Text = Me.MaximumValue.ToString
             Else
                 Me.Text = String.Empty
             End If
-        ElseIf IsNumeric(Me.Text) AndAlso CDbl(Me.Text) < Me.MinimumValue Then
+        ElseIf IsNumeric(Me.Text) AndAlso CDbl(Me.Text) < Me.MinimumValue AndAlso Not Me.Focused Then
             If Me.ReplaceOutOfRangeNumbersWithValidNumbers Then
                 Me.Text = Me.MinimumValue.ToString
             Else
