@@ -42,9 +42,8 @@ Public Class CustomDatePicker
                     Me.DateTextBox.Text = value.ToString
                 Else
                     Me.DateTextBox.Text = CDate(value).ToShortDateString
-                    ' The time of day is kept apart from the text and moved one second later, e.g.
-                    ' 10:00:00 is stored as 10:00:01.
-                    Me.time = CDate(value).AddSeconds(1).ToLongTimeString
+                    ' The time of day is kept apart from the text.
+                    Me.time = CDate(value).ToLongTimeString
                 End If
             ElseIf value = "<-auto->" Then
                 Me.DateTextBox.Text = "<-auto->"
@@ -99,7 +98,7 @@ Public Class CustomDatePicker
                     Me.Text = value.ToString
                 Else
                     Me.Text = value.Value.ToShortDateString
-                    Me.time = value.Value.AddSeconds(1).ToLongTimeString
+                    Me.time = value.Value.ToLongTimeString
                 End If
             ElseIf value Is Nothing OrElse value.Value = Nothing Then
                 Me.Text = ""

@@ -75,14 +75,15 @@ Public Class CustomDatePickerTests
 
             picker.Text = "12/16/2026 10:00:00"
             Assert.Equal("12/16/2026", picker.Text)
-            Assert.Equal(#12/16/2026 10:00:01 AM#, picker.Date.Value)
+            Assert.Equal(#12/16/2026 10:00:00 AM#, picker.Date.Value)
             Assert.Equal(#12/16/2026#, picker.DateOnly.Value)
             Assert.True(picker.HasDate)
 
             picker.Date = #1/1/2027#
             Assert.Equal("", picker.Text)
             picker.Date = #12/20/2026 8:00:00 PM#
-            Assert.Equal(#12/20/2026 8:00:01 PM#, picker.Date.Value)
+            picker.Date = picker.Date
+            Assert.Equal(#12/20/2026 8:00:00 PM#, picker.Date.Value)
 
             longDate.Text = "12/16/2026 10:00:00 AM"
             Assert.Equal("12/16/2026 10:00:00 AM", longDate.Text)
