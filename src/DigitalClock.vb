@@ -8,9 +8,9 @@ Public Class DigitalClock
     <Browsable(True), EditorBrowsable(EditorBrowsableState.Always), Category("Data"), Description("The start date/time you want the clock to use"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property UseServerDateAndTime As Boolean
     Private _lockTimerCounter As Integer = 0
-    Private _seconds, _minutes, _hours As Integer
     Private _serverTimeRetrieved As Boolean
     Private _startTime As DateTime
+    Private _sinceStartTime As Stopwatch
     Public Property DatabaseConnectionString As String
 
     Public Sub New(connection As String, useServerTime As Boolean)
@@ -19,8 +19,7 @@ Public Class DigitalClock
         ' Add any initialization after the InitializeComponent() call.
         DatabaseConnectionString = connection
         UseServerDateAndTime = useServerTime
-        ' The designer's 500 ms is overridden because in server mode each tick adds one second to
-        ' the counted time, so ticks must be one second apart.
+        ' The designer's 500 ms is overridden: the clock shows whole seconds.
         clockTimer.Interval = 1000
         clockTimer.Start()
         ' Runs one tick at once so the display, and the single server query, do not wait for the
@@ -28,21 +27,11 @@ Public Class DigitalClock
         OnTimerTick(Nothing, Nothing)
     End Sub
     Public Sub OnTimerTick(sender As Object, e As EventArgs) Handles clockTimer.Tick
-        ' A tick that arrives while UpdateTime is still running is skipped and does not advance
-        ' the counters.
+        ' A tick that arrives while UpdateTime is still running is skipped.
         If _lockTimerCounter = 0 Then
             _lockTimerCounter += 1
             UpdateTime()
             _lockTimerCounter -= 1
-            _seconds += 1
-            If (_seconds = 60) Then
-                _seconds = 0
-                _minutes += 1
-                If (_minutes = 60) Then
-                    _minutes = 0
-                    _hours += 1
-                End If
-            End If
         End If
     End Sub
     Public Sub UpdateTime()
@@ -67,20 +56,19 @@ Public Class DigitalClock
         Return count
     End Function
     ''' <summary>
-    ''' In server mode the server is queried only once. Later values are that reply plus the counted
-    ''' ticks, so 09:59:30 plus 45 ticks gives 10:00:15.
+    ''' In server mode the server is queried only once. Later values are that reply plus the time
+    ''' elapsed since, however late the ticks come, so 09:59:30 plus 45 seconds gives 10:00:15.
     ''' </summary>
     Private Function _GetTime() As DateTime
         Dim todaysDate As DateTime = DateTime.Now
         If UseServerDateAndTime Then
             If (_serverTimeRetrieved) Then
-                Dim tmp As DateTime = _startTime.AddHours(_hours)
-                tmp = tmp.AddMinutes(_minutes)
-                todaysDate = tmp.AddSeconds(_seconds)
+                todaysDate = _startTime.Add(_sinceStartTime.Elapsed)
             Else
                 Dim util As New Services.UtilitiesService(DatabaseConnectionString)
                 todaysDate = util.GetServerDateAndTime()
                 _startTime = todaysDate
+                _sinceStartTime = Stopwatch.StartNew()
                 _serverTimeRetrieved = True
             End If
         End If

@@ -31,19 +31,24 @@ Public Class DigitalClockTests
     ''' BRATENO_CONNECTION_STRING points at the PostgreSQL server on this machine.
     ''' </summary>
     <Fact>
-    Public Sub ServerTimeIsAskedOnceThenCountedOnEachTick()
+    Public Sub ServerTimeIsAskedOnceThenMovesWithTheTimeElapsed()
         Dim connection As String = Environment.GetEnvironmentVariable("BRATENO_CONNECTION_STRING")
-        Dim before As Date = New UtilitiesService(connection).GetServerDateAndTime()
+        Dim server As New UtilitiesService(connection)
+        Dim before As Date = server.GetServerDateAndTime()
         Using clock As New DigitalClock(connection, True)
             Dim start As Date = Date.Parse(Gauge(clock).Text)
             Assert.InRange((start.TimeOfDay - before.TimeOfDay).TotalSeconds, -1, 2)
 
-            ' A second query would fail on a port where nothing listens.
+            ' A second query would fail on a port where nothing listens. Ticks that come in a
+            ' burst, or late, do not move the clock away from the server's time.
             clock.DatabaseConnectionString = "Host=127.0.0.1;Port=1"
-            For tick As Integer = 1 To 3661
+            For tick As Integer = 1 To 60
                 clock.OnTimerTick(Nothing, Nothing)
             Next
-            Assert.Equal(start.AddSeconds(3661).ToLongTimeString, Gauge(clock).Text)
+            Threading.Thread.Sleep(2000)
+            clock.OnTimerTick(Nothing, Nothing)
+            Dim shown As Date = Date.Parse(Gauge(clock).Text)
+            Assert.InRange((shown.TimeOfDay - server.GetServerDateAndTime().TimeOfDay).TotalSeconds, -2, 1)
         End Using
     End Sub
 End Class
