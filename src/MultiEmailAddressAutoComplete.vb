@@ -57,14 +57,15 @@ Public Class MultiEmailAddressAutoComplete
         newTag = String.Format("{0}; ", newTag)
         Dim rightIndex As Integer = oldValues.IndexOf(";"c, position)
 
-        Dim a As String = oldValues.Substring(0, leftIndex) & newTag
+        Dim a As String = (oldValues.Substring(0, leftIndex) & newTag).Trim().Replace("; ", ";").Replace(";", "; ")
 
-        Dim b As String = a & If(rightIndex = -1, "", oldValues.Substring(rightIndex, oldValues.Length - rightIndex))
+        ' The segment's own ";" is replaced by the one in newTag, so no empty segment is left.
+        Dim b As String = a & If(rightIndex = -1, "", oldValues.Substring(rightIndex + 1).TrimStart())
         b = b.Trim().Replace("; ", ";").Replace(";", "; ")
 
         Text = b
-        ' The text box clamps a caret set past the end of the text to the end.
-        SelectionStart = a.Length + 2
+        ' The caret goes just after the inserted address and its "; ".
+        SelectionStart = a.Length
     End Sub
 
     ''' <summary>
@@ -117,7 +118,7 @@ Public Class MultiEmailAddressAutoComplete
                 ' Values must be set before typing, since Array.FindAll throws on a null array.
                 Dim candidates() As Common.POCO.EmailAddress = Array.FindAll(_values,
                                         Function(x) x.EmailAddress.Trim().StartsWith(realTagLeft, StringComparison.OrdinalIgnoreCase) _
-                                            AndAlso Not Me.SelectedValues.Contains(x.EmailAddress.ToLower().Trim()))
+                                            AndAlso Not Me.SelectedValues.Contains(x.EmailAddress.Trim(), StringComparer.OrdinalIgnoreCase))
                 If candidates.Length > 0 Then
                     _ShowListBox()
 
