@@ -48,7 +48,7 @@ Public Class DigitalClockTests
             Threading.Thread.Sleep(2000)
             clock.OnTimerTick(Nothing, Nothing)
             Dim shown As Date = Date.Parse(Gauge(clock).Text)
-            Assert.InRange((shown.TimeOfDay - server.GetServerDateAndTime().TimeOfDay).TotalSeconds, -2, 1)
+            Assert.InRange((shown.TimeOfDay - server.GetServerDateAndTime().TimeOfDay).TotalSeconds, -1.5, 1)
         End Using
     End Sub
 End Class
