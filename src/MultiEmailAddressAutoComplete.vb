@@ -38,7 +38,7 @@ Public Class MultiEmailAddressAutoComplete
     Private Sub _InitializeComponent()
         _listBox = New ListBox()
 
-        AddHandler DirectCast(_listBox, ListBox).Click, New EventHandler(AddressOf _HandleListBoxClickEvent)
+        AddHandler _listBox.Click, New EventHandler(AddressOf _HandleListBoxClickEvent)
     End Sub
 
     ''' <summary>
@@ -57,15 +57,15 @@ Public Class MultiEmailAddressAutoComplete
         newTag = String.Format("{0}; ", newTag)
         Dim rightIndex As Integer = oldValues.IndexOf(";"c, position)
 
-        Dim a As String = (oldValues.Substring(0, leftIndex) & newTag).Trim().Replace("; ", ";").Replace(";", "; ")
+        Dim textThroughNewTag As String = (oldValues.Substring(0, leftIndex) & newTag).Trim().Replace("; ", ";").Replace(";", "; ")
 
         ' The segment's own ";" is replaced by the one in newTag, so no empty segment is left.
-        Dim b As String = a & If(rightIndex = -1, "", oldValues.Substring(rightIndex + 1).TrimStart())
-        b = b.Trim().Replace("; ", ";").Replace(";", "; ")
+        Dim newValues As String = textThroughNewTag & If(rightIndex = -1, "", oldValues.Substring(rightIndex + 1).TrimStart())
+        newValues = newValues.Trim().Replace("; ", ";").Replace(";", "; ")
 
-        Text = b
+        Text = newValues
         ' The caret goes just after the inserted address and its "; ".
-        SelectionStart = a.Length
+        SelectionStart = textThroughNewTag.Length
     End Sub
 
     ''' <summary>
@@ -112,12 +112,12 @@ Public Class MultiEmailAddressAutoComplete
         If currentValue <> _formerValue Then
             _formerValue = currentValue
 
-            Dim realTagLeft As String = _GetWord()
+            Dim currentWord As String = _GetWord()
 
-            If realTagLeft.Length > 0 Then
+            If currentWord.Length > 0 Then
                 ' Values must be set before typing, since Array.FindAll throws on a null array.
                 Dim candidates() As Common.POCO.EmailAddress = Array.FindAll(_values,
-                                        Function(x) x.EmailAddress.Trim().StartsWith(realTagLeft, StringComparison.OrdinalIgnoreCase) _
+                                        Function(x) x.EmailAddress.Trim().StartsWith(currentWord, StringComparison.OrdinalIgnoreCase) _
                                             AndAlso Not Me.SelectedValues.Contains(x.EmailAddress.Trim(), StringComparer.OrdinalIgnoreCase))
                 If candidates.Length > 0 Then
                     _ShowListBox()
@@ -172,7 +172,6 @@ Public Class MultiEmailAddressAutoComplete
                 End If
 
             Case Keys.Up
-                Dim isLastCurrentSelectedItem As Boolean = True
                 If _listBox.Visible Then
                     If _listBox.SelectedIndex > 0 Then
                         _listBox.SelectedIndex -= 1
