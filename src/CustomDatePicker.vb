@@ -13,9 +13,9 @@ Public Class CustomDatePicker
     ''' These hide the base events so handlers receive this control as sender rather than the inner
     ''' text box.
     ''' </summary>
-    Public Event Leave(ByVal sender As Object, ByVal e As System.EventArgs)
-    Public Event KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-    Public Event TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Shadows Event Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Shadows Event KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Public Shadows Event TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Public time As String = ""
 
@@ -32,18 +32,18 @@ Public Class CustomDatePicker
             If value = "" Then
                 Me.DateTextBox.Text = ""
                 time = ""
-            ElseIf IsDate(value) And value.ToString.Length >= 8 And value <> "01/01/0001" Then
+            ElseIf IsDate(value) And value.Length >= 8 And value <> "01/01/0001" Then
                 Dim tempDate As Date = CDate(value)
                 ' A date after MaxDate clears the box instead of being shown.
                 If MaxDate.HasValue AndAlso tempDate > MaxDate.Value Then
                     Me.DateTextBox.Text = ""
                     time = ""
-                ElseIf Me._AllowLongDate = True Then
-                    Me.DateTextBox.Text = value.ToString
+                ElseIf Me.AllowLongDate Then
+                    Me.DateTextBox.Text = value
                 Else
-                    Me.DateTextBox.Text = CDate(value).ToShortDateString
+                    Me.DateTextBox.Text = tempDate.ToShortDateString
                     ' The time of day is kept apart from the text.
-                    Me.time = CDate(value).ToLongTimeString
+                    Me.time = tempDate.ToLongTimeString
                 End If
             ElseIf value = "<-auto->" Then
                 Me.DateTextBox.Text = "<-auto->"
@@ -396,8 +396,7 @@ Public Class CustomDatePicker
         ' calendar icon rely on them.
         Me._popup = New Popup(Me._calendarControl, Me.CalendarPictureBox)
         AddHandler Me._calendarControl.DateSelected, AddressOf Me.CalendarControl_DateSelected
-        Dim tempParent As Control = Me.Parent
-        If tempParent Is Nothing Then Exit Sub
+        If Me.Parent Is Nothing Then Exit Sub
         Dim tempProcess As Process = Process.GetCurrentProcess
         ' Under the Visual Studio designer no default is applied, so DefaultDate is not written
         ' into the form as Text.
