@@ -1,15 +1,5 @@
 Imports System.ComponentModel
 
-Namespace Core.UI
-''' <summary>
-''' This is a separate type from BrateNo.NumericOnlyTextBox and merges with the designer part in
-''' this namespace.
-''' </summary>
-Class NumericOnlyTextBox
-
-End Class
-End Namespace
-
 ''' <summary>
 ''' Text box for whole numbers with an optional leading sign, kept within MinimumValue and
 ''' MaximumValue.
@@ -70,16 +60,16 @@ Public Class NumericOnlyTextBox
         ' Intercept Windows messages
         If m.Msg = 770 Then
             ' Intercept message when user Pastes data
-            Dim iData As String = Clipboard.GetText()
-            If String.IsNullOrEmpty(iData) Then
+            Dim clipboardText As String = Clipboard.GetText()
+            If String.IsNullOrEmpty(clipboardText) Then
                 Return
-            ElseIf iData.IndexOf("+"c) >= 0 AndAlso Me.SelectionStart <> 0 Then
+            ElseIf clipboardText.IndexOf("+"c) >= 0 AndAlso Me.SelectionStart <> 0 Then
                 Return
             Else
-                Dim i As Integer
-                If Not Int32.TryParse(iData, i) Then
+                Dim pastedNumber As Integer
+                If Not Int32.TryParse(clipboardText, pastedNumber) Then
                     Return
-                ElseIf i < 0 AndAlso Me.SelectionStart <> 0 Then
+                ElseIf pastedNumber < 0 AndAlso Me.SelectionStart <> 0 Then
                     Return
                 End If
             End If
